@@ -112,6 +112,7 @@ Public Class Form1
         orgaserver.Add("https://node2.example/")
         orgaserver.Add("https://node3.example/transfer/")
         orgaserver.Add("https://node4.example/transfer/")
+        If Environment.GetEnvironmentVariable("MYOOP_SERVER") <> "" Then orgaserver = New List(Of String) From {Environment.GetEnvironmentVariable("MYOOP_SERVER")}
         TimerGetDBServer = New Timer
         TimerGetDBServer.Interval = 100
         AddHandler TimerGetDBServer.Tick, AddressOf TimerGetDBServer_Tick
