@@ -12,7 +12,10 @@ Public Class QRCode_encode
     End Enum
 
     Public Enum QRCodeForce
+        ' Draws the version and mask given.
         ForceOwnSettings
+        ' Takes the smallest version that the text fits and the mask with the lowest penalty.
+        AutoSettings
     End Enum
 
     Public Enum QRCodeVersion
@@ -88,7 +91,11 @@ Public Class QRCode_encode
     End Sub
 
     Public Function Generate() As Bitmap
-        Return QRCode_StartNew(Version, TileSize, ErrorCorrection, Text, RandSize, Mask)
+        If Not QRCode_CheckJIS8(Text) Then Throw New ArgumentException("The text must hold one or more ASCII characters.", NameOf(Text))
+        If Force = QRCodeForce.ForceOwnSettings Then Return QRCode_StartNew(Version, TileSize, ErrorCorrection, Text, RandSize, Mask)
+        Dim FittingVersion As Integer = QRCode_GetVersion(ErrorCorrection, Text)
+        If FittingVersion = -1 Then Throw New ArgumentException("The text is too long for every version at this error correction level.", NameOf(Text))
+        Return QRCode_StartNew(FittingVersion, TileSize, ErrorCorrection, Text, RandSize, -1)
     End Function
 
 End Class

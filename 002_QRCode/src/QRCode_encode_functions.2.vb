@@ -90,7 +90,7 @@ Partial Module QRCode_encode_functions
             Case 1
                 For Row As Integer = 0 To Size - 1
                     For Column As Integer = 0 To Size - 1
-                        If Row Mod 2 = 0 Then
+                        If Column Mod 2 = 0 Then
                             If QRCode_Check_Tile(Tilesize, Row + 1, Column + 1, QRCode) = 1 Then
                                 QRCode_Clear_Tile(Tilesize, Row + 1, Column + 1, QRCode)
                             Else
@@ -103,7 +103,7 @@ Partial Module QRCode_encode_functions
             Case 2
                 For Row As Integer = 0 To Size - 1
                     For Column As Integer = 0 To Size - 1
-                        If Column Mod 2 = 0 Then
+                        If Row Mod 3 = 0 Then
                             If QRCode_Check_Tile(Tilesize, Row + 1, Column + 1, QRCode) = 1 Then
                                 QRCode_Clear_Tile(Tilesize, Row + 1, Column + 1, QRCode)
                             Else
@@ -130,7 +130,7 @@ Partial Module QRCode_encode_functions
             Case 4
                 For Row As Integer = 0 To Size - 1
                     For Column As Integer = 0 To Size - 1
-                        If ((Row / 2) + (Column / 3)) Mod 2 = 0 Then
+                        If ((Column \ 2) + (Row \ 3)) Mod 2 = 0 Then
                             If QRCode_Check_Tile(Tilesize, Row + 1, Column + 1, QRCode) = 1 Then
                                 QRCode_Clear_Tile(Tilesize, Row + 1, Column + 1, QRCode)
                             Else

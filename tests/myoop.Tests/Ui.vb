@@ -27,7 +27,17 @@ Module Ui
         Return True
     End Function
 
-    Function Decode(image As Image) As String
-        Return New ZXing.BarcodeReader().Decode(CType(image, Bitmap)).Text
+    ' Reads a QR code of tileSize pixels a module inside a border of that many modules: ZXing's
+    ' decoder on the modules' centres (ZXing's finder misses some valid codes, its own among them).
+    Function Decode(image As Image, tileSize As Integer, border As Integer) As String
+        Dim bitmap As Bitmap = CType(image, Bitmap)
+        Dim modules As Integer = bitmap.Width \ tileSize - 2 * border
+        Dim matrix As New ZXing.Common.BitMatrix(modules)
+        For x As Integer = 0 To modules - 1
+            For y As Integer = 0 To modules - 1
+                matrix(x, y) = bitmap.GetPixel((border + x) * tileSize + tileSize \ 2, (border + y) * tileSize + tileSize \ 2).GetBrightness() < 0.5
+            Next
+        Next
+        Return New ZXing.QrCode.Internal.Decoder().decode(matrix, Nothing).Text
     End Function
 End Module
