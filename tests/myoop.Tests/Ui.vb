@@ -16,6 +16,30 @@ Module Ui
         Return form
     End Function
 
+    ' Starts the transfer server stand-in on a free port of 127.0.0.1; returns its URL.
+    Function StartServer(ByRef server As Stubs.TransferServer) As String
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        server = New Stubs.TransferServer(port)
+        server.Start()
+        Return "http://127.0.0.1:" & port & "/"
+    End Function
+
+    ' Uploads a file to the stand-in as the smartphone app would.
+    Sub Upload(server As String, file As Byte(), name As String, deviceguid As String, secureguid As String, parts As Integer)
+        Using client As New Net.WebClient()
+            client.UploadData(server & "upload.php?name=" & name & "&deviceguid=" & deviceguid & "&secureguid=" & secureguid & "&parts=" & parts, file)
+        End Using
+    End Sub
+
+    Function Ask(url As String) As String
+        Using client As New Net.WebClient()
+            Return client.DownloadString(url)
+        End Using
+    End Function
+
     ' Pumps the form's messages until the condition holds; False after the time-out.
     Function WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 20) As Boolean
         Dim until As Date = Now.AddSeconds(seconds)
