@@ -1,9 +1,116 @@
+Imports System.IO
+
+' Form1's menus, buttons and settings, each as a user reaches it from the window.
 Public Class Form1Tests
+    Inherits WithServer
+
     <Fact>
     Sub WithoutServerShowsGermanStatusOnRed()
         Using form = StartForm1("http://127.0.0.1:1/")
             Assert.True(WaitFor(Function() form.LStatus.BackColor = Color.Red))
             Assert.Equal("Kein Server verfügbar. Nächster Version wird in 10 Sekunden gestartet", form.LStatus.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub LanguageMenuSwitchesTaggedTextsAndStatus()
+        Using form = Started()
+            form.EnglishToolStripMenuItem.PerformClick()
+            Assert.Equal("Please choose a storage location on this computer.", form.Label1.Text)
+            Assert.Equal("Choose folder", form.Button1.Text)
+            Assert.Equal("Language", form.SpracheToolStripMenuItem.Text)
+            Assert.Equal("About myoop", form.InfoÜberMediaTransporterToolStripMenuItem.Text)
+            Assert.True(WaitFor(Function() form.LStatus.Text = "nothing to receive"))
+            form.FrenchToolStripMenuItem.PerformClick()
+            Assert.Equal("Choisir le dossier", form.Button1.Text)
+            Assert.Equal("Ouvrir le dossier", form.BOrdnerOeffnen.Text)
+            Assert.Equal("Langue", form.SpracheToolStripMenuItem.Text)
+            Assert.True(WaitFor(Function() form.LStatus.Text = "rien à recevoir"))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub IdsFolderAndLanguageSurviveARestart()
+        Dim qrcode As String
+        Using form = Started()
+            form.EnglishToolStripMenuItem.PerformClick()
+            form.appdata.Pfad = Folder
+            qrcode = Decode(form.PictureBox1.Image, 5, 5)
+        End Using
+        Using form = StartForm1(Url, freshSettings:=False)
+            Assert.True(WaitFor(Function() form.LStatus.Text = "OK"))
+            Assert.Equal(qrcode, Decode(form.PictureBox1.Image, 5, 5))
+            Assert.Equal(qrcode, form.appdata.deviceguid & "/" & form.appdata.secureguid & "/" & qrcode.Split("/"c)(2))
+            Assert.Equal(Folder, form.TB_Path.Text)
+            Assert.Equal("Choose folder", form.Button1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub ChooseFolderTakesTheDialogsChoiceAndCancelKeepsThePath()
+        Using form = Started()
+            Dim before As String = form.TB_Path.Text
+            form.FolderBrowserDialog1.SelectedPath = Folder
+            AnswerDialog(form, "Cancel")
+            form.Button1.PerformClick()
+            Assert.Equal(before, form.TB_Path.Text)
+            Assert.Equal(before, form.appdata.Pfad)
+            AnswerDialog(form, "OK")
+            form.Button1.PerformClick()
+            Assert.Equal(Folder, form.TB_Path.Text)
+            Assert.Equal(Folder, form.appdata.Pfad)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub OpenFolderRunsExplorerWithTheFolder()
+        Dim record As String = Path.Combine(Folder, "explorer.txt")
+        File.WriteAllText(Path.Combine(Folder, "explorer"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & record & "'" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(Folder, "explorer")).WaitForExit()
+        Dim searchPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Folder & ":" & searchPath)
+        Try
+            Using form = Started()
+                form.TB_Path.Text = Folder
+                form.BOrdnerOeffnen.PerformClick()
+                Assert.True(WaitFor(Function() File.Exists(record) AndAlso File.ReadAllText(record) = Folder & vbLf))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searchPath)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub NewQRCodeMakesStoresAndUsesNewIdsAndCancelKeepsThem()
+        Using form = Started()
+            Dim old As String = Decode(form.PictureBox1.Image, 5, 5)
+            AnswerDialog(form, "Cancel")
+            form.NeuenQRCodeErzeugenToolStripMenuItem.PerformClick()
+            Assert.Equal(old, Decode(form.PictureBox1.Image, 5, 5))
+            Assert.StartsWith(form.appdata.deviceguid & "/", old)
+
+            AnswerDialog(form, "OK")
+            form.NeuenQRCodeErzeugenToolStripMenuItem.PerformClick()
+            Dim ids As String = form.appdata.deviceguid & "/" & form.appdata.secureguid
+            Assert.False(old.StartsWith(ids))
+            Assert.StartsWith(ids & "/", Decode(form.PictureBox1.Image, 5, 5))
+            Dim stored As myoop.CAppData
+            Using stream As New FileStream(SettingsFile, FileMode.Open)
+                stored = CType(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(stream), myoop.CAppData)
+            End Using
+            Assert.Equal(ids, stored.deviceguid & "/" & stored.secureguid)
+            Assert.True(WaitFor(Function() Decode(form.PictureBox1.Image, 5, 5).StartsWith(ids.ToLower() & "/")))
+            Assert.True(WaitFor(Function() form.LStatus.Text = "nichts zu empfangen"))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub InfoMenuOpensAndClosesForm2()
+        Using form = Started()
+            Dim answered = AnswerDialog(form, "OK")
+            form.InfoÜberMediaTransporterToolStripMenuItem.PerformClick()
+            Assert.IsType(Of myoop.Form2)(Assert.Single(answered))
+            Assert.False(answered(0).Visible)
         End Using
     End Sub
 End Class

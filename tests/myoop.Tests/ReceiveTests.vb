@@ -3,21 +3,11 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 ' The receive loop of Form1 against the transfer server stand-in.
 Public Class ReceiveTests
-    Implements IDisposable
-
-    Private ReadOnly Server As Stubs.TransferServer
-    Private ReadOnly Url As String = StartServer(Server)
-    Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Server.Stop()
-        Directory.Delete(Folder, True)
-    End Sub
+    Inherits WithServer
 
     <Fact>
     Sub StartShowsTheQRCodeOfTheIdsThenNothingToReceive()
-        Using form = StartForm1(Url)
-            Assert.True(WaitFor(Function() form.LStatus.Text = "OK"))
+        Using form = Started()
             Assert.Equal(Color.Green, form.LStatus.BackColor)
             Dim ids As String = form.appdata.deviceguid & form.appdata.secureguid
             Dim sum As Integer = ids.Sum(Function(c) AscW(c))
@@ -33,10 +23,8 @@ Public Class ReceiveTests
         For i As Integer = 0 To file.Length - 1
             file(i) = CByte((i * 7) Mod 256)
         Next
-        Using form = StartForm1(Url)
-            Assert.True(WaitFor(Function() form.LStatus.Text = "OK"))
+        Using form = Started()
             form.appdata.Pfad = Folder
-            form.Timer1.Interval = 100
             Dim ids As String() = Decode(form.PictureBox1.Image, 5, 5).Split("/"c)
             Upload(Url, file, "photo.jpg", ids(0), ids(1), 3)
             Dim target As String = Path.Combine(Folder, "photo.jpg")
@@ -53,9 +41,7 @@ Public Class ReceiveTests
             Dim stored As New myoop.CAppData With {.deviceguid = "device-1", .secureguid = "secret-1-secret-1", .Pfad = Folder}
             Call New BinaryFormatter().Serialize(stream, stored)
         End Using
-        Using form = StartForm1(Url, freshSettings:=False)
-            Assert.True(WaitFor(Function() form.LStatus.Text = "OK"))
-            form.Timer1.Interval = 100
+        Using form = Started(freshSettings:=False)
             Upload(Url, {1, 2, 3}, "photo.jpg", "device-1", "another-secret-2", 1)
             Assert.True(WaitFor(Function() form.LStatus.BackColor = Color.Red))
             Assert.Equal("Schritt 2 muss in 10 Sekunden wiederholt werden", form.LStatus.Text)

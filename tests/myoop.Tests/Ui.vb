@@ -53,6 +53,36 @@ Module Ui
 
     ' Reads a QR code of tileSize pixels a module inside a border of that many modules: ZXing's
     ' decoder on the modules' centres (ZXing's finder misses some valid codes, its own among them).
+    ' Answers the next dialog that opens over main by clicking its button with that text, from a
+    ' timer that the dialog's own message loop runs. The list gets the dialog answered.
+    Function AnswerDialog(main As Form, buttonText As String) As List(Of Form)
+        Dim answered As New List(Of Form)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                For Each dialog As Form In Application.OpenForms
+                    Dim button As Button = FindButton(dialog, buttonText)
+                    If dialog IsNot main AndAlso button IsNot Nothing Then
+                        timer.Stop()
+                        answered.Add(dialog)
+                        button.PerformClick()
+                        Return
+                    End If
+                Next
+            End Sub
+        timer.Start()
+        Return answered
+    End Function
+
+    Private Function FindButton(parent As Control, text As String) As Button
+        For Each child As Control In parent.Controls
+            If TypeOf child Is Button AndAlso child.Text = text Then Return CType(child, Button)
+            Dim inner As Button = FindButton(child, text)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+
     Function Decode(image As Image, tileSize As Integer, border As Integer) As String
         Dim bitmap As Bitmap = CType(image, Bitmap)
         Dim modules As Integer = bitmap.Width \ tileSize - 2 * border
@@ -65,3 +95,25 @@ Module Ui
         Return New ZXing.QrCode.Internal.Decoder().decode(matrix, Nothing).Text
     End Function
 End Module
+
+' A transfer server stand-in and an empty folder for each test, both gone after it.
+Public MustInherit Class WithServer
+    Implements IDisposable
+
+    Protected ReadOnly Server As Stubs.TransferServer
+    Protected ReadOnly Url As String = StartServer(Server)
+    Protected ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Server.Stop()
+        Directory.Delete(Folder, True)
+    End Sub
+
+    ' Form1 once the stand-in has answered, its receive loop stepping every 100 ms.
+    Protected Function Started(Optional freshSettings As Boolean = True) As myoop.Form1
+        Dim form = StartForm1(Url, freshSettings)
+        Assert.True(WaitFor(Function() form.LStatus.Text = "OK"))
+        form.Timer1.Interval = 100
+        Return form
+    End Function
+End Class
