@@ -62,7 +62,7 @@ Module Ui
             Sub()
                 For Each dialog As Form In Application.OpenForms
                     Dim button As Button = FindButton(dialog, buttonText)
-                    If dialog IsNot main AndAlso button IsNot Nothing Then
+                    If dialog IsNot main AndAlso dialog.Visible AndAlso button IsNot Nothing Then
                         timer.Stop()
                         answered.Add(dialog)
                         button.PerformClick()
