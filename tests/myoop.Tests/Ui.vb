@@ -51,8 +51,6 @@ Module Ui
         Return True
     End Function
 
-    ' Reads a QR code of tileSize pixels a module inside a border of that many modules: ZXing's
-    ' decoder on the modules' centres (ZXing's finder misses some valid codes, its own among them).
     ' Answers the next dialog that opens over main by clicking its button with that text, from a
     ' timer that the dialog's own message loop runs. The list gets the dialog answered.
     Function AnswerDialog(main As Form, buttonText As String) As List(Of Form)
@@ -83,6 +81,8 @@ Module Ui
         Return Nothing
     End Function
 
+    ' Reads a QR code of tileSize pixels a module inside a border of that many modules: ZXing's
+    ' decoder on the modules' centres (ZXing's finder misses some valid codes, its own among them).
     Function Decode(image As Image, tileSize As Integer, border As Integer) As String
         Dim bitmap As Bitmap = CType(image, Bitmap)
         Dim modules As Integer = bitmap.Width \ tileSize - 2 * border
