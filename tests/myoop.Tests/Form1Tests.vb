@@ -37,8 +37,7 @@ Public Class Form1Tests
             form.appdata.Pfad = Folder
             qrcode = Decode(form.PictureBox1.Image, 5, 5)
         End Using
-        Using form = StartForm1(Url, freshSettings:=False)
-            Assert.True(WaitFor(Function() form.LStatus.Text = "OK"))
+        Using form = Started(freshSettings:=False)
             Assert.Equal(qrcode, Decode(form.PictureBox1.Image, 5, 5))
             Assert.Equal(qrcode, form.appdata.deviceguid & "/" & form.appdata.secureguid & "/" & qrcode.Split("/"c)(2))
             Assert.Equal(Folder, form.TB_Path.Text)
