@@ -11,7 +11,7 @@ dotnet build -nologo -v q stubs/TransferServer/TransferServer.vbproj > /dev/null
 mkdir -p "run/C:/Documents and Settings/All Users/Documents/mYoop"
 cd run
 export MONO_IOMAP=all LC_ALL=de_DE MYOOP_SERVER=http://127.0.0.1:$port/
-# Windows Explorer's stand-in, for the "Ordner öffnen" button.
+# The stand-ins of Windows Explorer ("Ordner öffnen") and of the web browser (Hilfe menu).
 export PATH="$PWD/../stubs:$PATH"
 mono ../stubs/TransferServer/bin/Debug/net48/TransferServer.exe "$port" &
 trap 'kill $!' EXIT

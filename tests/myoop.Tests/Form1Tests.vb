@@ -63,21 +63,39 @@ Public Class Form1Tests
 
     <Fact>
     Sub OpenFolderRunsExplorerWithTheFolder()
-        Dim record As String = Path.Combine(Folder, "explorer.txt")
-        File.WriteAllText(Path.Combine(Folder, "explorer"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & record & "'" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(Folder, "explorer")).WaitForExit()
+        Assert.Equal(Folder & vbLf, Recorded("explorer",
+            Sub(form)
+                form.TB_Path.Text = Folder
+                form.BOrdnerOeffnen.PerformClick()
+            End Sub))
+    End Sub
+
+    <Fact>
+    Sub VendorMenuRunsTheBrowserAndMyoopGoesOn()
+        Assert.Equal(vbLf, Recorded("https:/www.vendor.example", Sub(form) form.WwwitcodedeToolStripMenuItem.PerformClick()))
+    End Sub
+
+    ' Puts a program that records its arguments at Folder/program, with Folder first on the PATH,
+    ' clicks, and returns the record once the program has run and while Form1 is still open.
+    Private Function Recorded(program As String, click As Action(Of myoop.Form1)) As String
+        Dim record As String = Path.Combine(Folder, "record.txt")
+        Dim recorder As String = Path.Combine(Folder, program)
+        Directory.CreateDirectory(Path.GetDirectoryName(recorder))
+        File.WriteAllText(recorder, "#!/bin/sh" & vbLf & "echo ""$*"" > '" & record & "'" & vbLf)
+        Process.Start("chmod", "+x " & recorder).WaitForExit()
         Dim searchPath As String = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", Folder & ":" & searchPath)
         Try
             Using form = Started()
-                form.TB_Path.Text = Folder
-                form.BOrdnerOeffnen.PerformClick()
-                Assert.True(WaitFor(Function() File.Exists(record) AndAlso File.ReadAllText(record) = Folder & vbLf))
+                click(form)
+                Assert.True(WaitFor(Function() File.Exists(record) AndAlso File.ReadAllText(record).EndsWith(vbLf)))
+                Assert.True(form.Visible)
+                Return File.ReadAllText(record)
             End Using
         Finally
             Environment.SetEnvironmentVariable("PATH", searchPath)
         End Try
-    End Sub
+    End Function
 
     <Fact>
     Sub NewQRCodeMakesStoresAndUsesNewIdsAndCancelKeepsThem()
