@@ -66,6 +66,7 @@ Partial Module QRCode_encode_functions
         ' The first blocks are one data codeword shorter than the last DataCount Mod BlockCount.
         Dim ShortLength As Integer = DataCount \ BlockCount
         Dim ShortBlocks As Integer = BlockCount - DataCount Mod BlockCount
+        Dim BlockStart = Function(b As Integer) b * ShortLength + Math.Max(0, b - ShortBlocks)
 
         ' The pad codewords alternate on from where FillUp stopped. The last data byte ends in the
         ' 4-bit terminator, so it is never 236 or 17.
@@ -91,7 +92,7 @@ Partial Module QRCode_encode_functions
         ' Each block's EC codewords are the remainder of its data divided by the generator.
         Dim Ec(BlockCount - 1, EcCount - 1) As Integer
         For b As Integer = 0 To BlockCount - 1
-            Dim Start As Integer = b * ShortLength + Math.Max(0, b - ShortBlocks)
+            Dim Start As Integer = BlockStart(b)
             Dim BlockLength As Integer = ShortLength + If(b >= ShortBlocks, 1, 0)
             For i As Integer = Start To Start + BlockLength - 1
                 Dim Factor As Integer = Data(i) Xor Ec(b, 0)
@@ -107,7 +108,7 @@ Partial Module QRCode_encode_functions
         For i As Integer = 0 To ShortLength
             For b As Integer = 0 To BlockCount - 1
                 If i < ShortLength OrElse b >= ShortBlocks Then
-                    Result(Position) = Data(b * ShortLength + Math.Max(0, b - ShortBlocks) + i)
+                    Result(Position) = Data(BlockStart(b) + i)
                     Position += 1
                 End If
             Next
