@@ -35,7 +35,7 @@ Public Class Form1
             If GUID.Length > 0 Then GUID &= "-"
             For i = 1 To section
                 rng.GetBytes(rndbyte)
-                Dim c As Integer = (rndbyte(0) Mod 16) + 1
+                Dim c As Integer = rndbyte(0) Mod 16
                 If c < 10 Then
                     c = c + &H30
                 Else
@@ -61,11 +61,11 @@ Public Class Form1
         LStatus.Text = "OK"
         LStatus.BackColor = Color.Green
 
-        Dim formatter As New BinaryFormatter
+        Dim formatter As New BinaryFormatter With {.Binder = New CAppDataBinder}
         Try
-            Dim stream As New FileStream("C:\Documents and Settings\All Users\Documents\mYoop\data", FileMode.Open)
-            appdata = formatter.Deserialize(stream)
-            stream.Close()
+            Using stream As New FileStream("C:\Documents and Settings\All Users\Documents\mYoop\data", FileMode.Open)
+                appdata = formatter.Deserialize(stream)
+            End Using
         Catch ex As Exception
             appdata.deviceguid = GUID()
             appdata.secureguid = GUID()
@@ -210,7 +210,7 @@ Public Class Form1
         Return Not String.IsNullOrEmpty(name) AndAlso name.IndexOfAny(Path.GetInvalidFileNameChars()) < 0 AndAlso name <> "." AndAlso name <> ".."
     End Function
 
-    Shared Function Decrypt2(input As Byte(), pass As String) As String
+    Shared Function Decrypt2(input As Byte(), pass As String) As Byte()
 
         ' create the object for the RjndaelManaged class
         Dim rijndael As New RijndaelManaged With {
@@ -230,20 +230,19 @@ Public Class Form1
 
         decryptor.Dispose()
         rijndael.Dispose()
-        ' convert byte array back to string
-        Return System.Text.Encoding.Default.GetString(decryptBytes)
+        Return decryptBytes
     End Function
 
     Public Sub downloadfile(filename As String)
         Try
-            Dim myWebClient As New WebClient
-            myWebClient.Proxy = New WebProxy()
-            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
-            If Not IsPlainFileName(filename) OrElse Not IsPlainFileName(medianame) Then Throw New InvalidDataException()
-            If Directory.Exists(appdata.Pfad & "/temp/") = False Then Directory.CreateDirectory(appdata.Pfad & "/temp/")
-            myWebClient.DownloadFile(dlink, appdata.Pfad & "\temp\" & filename)
-            myWebClient.Dispose()
-            System.IO.File.AppendAllText(appdata.Pfad & "\" & medianame, Decrypt2(System.IO.File.ReadAllBytes(appdata.Pfad & "/temp/" & filename), appdata.secureguid.Substring(0, 16)), Encoding.Default)
+            Using myWebClient As New WebClient
+                myWebClient.Proxy = New WebProxy()
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
+                If Not IsPlainFileName(filename) OrElse Not IsPlainFileName(medianame) Then Throw New InvalidDataException()
+                If Directory.Exists(appdata.Pfad & "/temp/") = False Then Directory.CreateDirectory(appdata.Pfad & "/temp/")
+                myWebClient.DownloadFile(dlink, appdata.Pfad & "\temp\" & filename)
+            End Using
+            My.Computer.FileSystem.WriteAllBytes(appdata.Pfad & "\" & medianame, Decrypt2(System.IO.File.ReadAllBytes(appdata.Pfad & "/temp/" & filename), appdata.secureguid.Substring(0, 16)), True)
             System.IO.File.Delete(appdata.Pfad & "/temp/" & filename)
             DownloadProcessStatus = 3
             LStatus.Text = "OK"
@@ -279,13 +278,13 @@ Public Class Form1
 
     Async Sub Downloadfile2(filename As String)
         Try
-            Dim myWebClient As New WebClient
-            myWebClient.Proxy = New WebProxy()
-            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
-            If Not IsPlainFileName(filename) OrElse Not IsPlainFileName(medianame) Then Throw New InvalidDataException()
-            myWebClient.DownloadFile(dlink, appdata.Pfad & "\temp\" & filename)
-            myWebClient.Dispose()
-            System.IO.File.AppendAllText(appdata.Pfad & "\" & medianame, Decrypt2(System.IO.File.ReadAllBytes(appdata.Pfad & "/temp/" & filename), appdata.secureguid.Substring(0, 16)), Encoding.Default)
+            Using myWebClient As New WebClient
+                myWebClient.Proxy = New WebProxy()
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
+                If Not IsPlainFileName(filename) OrElse Not IsPlainFileName(medianame) Then Throw New InvalidDataException()
+                myWebClient.DownloadFile(dlink, appdata.Pfad & "\temp\" & filename)
+            End Using
+            My.Computer.FileSystem.WriteAllBytes(appdata.Pfad & "\" & medianame, Decrypt2(System.IO.File.ReadAllBytes(appdata.Pfad & "/temp/" & filename), appdata.secureguid.Substring(0, 16)), True)
             System.IO.File.Delete(appdata.Pfad & "/temp/" & filename)
             deletefile()
         Catch ex As Exception

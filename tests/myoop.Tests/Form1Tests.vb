@@ -46,6 +46,29 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Sub DataFileOfAnotherTypeMakesNoObjectAndGivesNewIds()
+        Directory.CreateDirectory(Path.GetDirectoryName(SettingsFile))
+        Using stream As New FileStream(SettingsFile, FileMode.Create)
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, New OtherData)
+        End Using
+        Using form = Started(freshSettings:=False)
+            Assert.False(OtherData.Made)
+            Assert.StartsWith(form.appdata.deviceguid & "/" & form.appdata.secureguid & "/", Decode(form.PictureBox1.Image, 5, 5))
+        End Using
+    End Sub
+
+    ' What another program could have stored in the data file; records when one is made from it.
+    <Serializable>
+    Public Class OtherData
+        Public Shared Made As Boolean
+
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Deserialized(context As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
+
+    <Fact>
     Sub ChooseFolderTakesTheDialogsChoiceAndCancelKeepsThePath()
         Using form = Started()
             Dim before As String = form.TB_Path.Text

@@ -35,6 +35,29 @@ Public Class ReceiveTests
     End Sub
 
     <Fact>
+    Sub UploadedFileArrivesByteForByteUnderAUtf8CodePage()
+        ' myoop as its own program, where Encoding.Default is UTF-8, as on a Windows set to UTF-8.
+        Dim settings As String = Path.Combine(Folder, SettingsFile)
+        Directory.CreateDirectory(Path.GetDirectoryName(settings))
+        Using stream As New FileStream(settings, FileMode.Create)
+            Call New BinaryFormatter().Serialize(stream, New myoop.CAppData With {.deviceguid = "device-1", .secureguid = "secret-1-secret-1", .Pfad = Folder})
+        End Using
+        Dim start As New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "myoop.exe")) With {.UseShellExecute = False, .WorkingDirectory = Folder}
+        start.EnvironmentVariables("LC_ALL") = "C.UTF-8"
+        start.EnvironmentVariables("MYOOP_SERVER") = Url
+        Dim file As Byte() = {0, 128, 255, 195, 40, 13, 10, 26}
+        Using program As Process = Process.Start(start)
+            Try
+                Upload(Url, file, "photo.jpg", "device-1", "secret-1-secret-1", 1)
+                Assert.True(WaitFor(Function() Ask(Url & "download2.php?deviceguid=device-1") = "nothing", 60))
+                Assert.Equal(file, IO.File.ReadAllBytes(Path.Combine(Folder, "photo.jpg")))
+            Finally
+                program.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Sub PartThatDoesNotDecryptIsRetriedAndStaysQueued()
         Directory.CreateDirectory(Path.GetDirectoryName(SettingsFile))
         Using stream As New FileStream(SettingsFile, FileMode.Create)
