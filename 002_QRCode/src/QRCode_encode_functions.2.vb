@@ -52,9 +52,7 @@ Partial Module QRCode_encode_functions
                 ' The comparison is strict, so on equal totals the earlier mask keeps its place.
                 If Penalty(I) < Best_Penalty Then
                     Best_Penalty = Penalty(I)
-                    If I <> 4 Then
-                        Best_Mask = I
-                    End If
+                    Best_Mask = I
                 End If
             Next
         End If
@@ -221,7 +219,8 @@ Partial Module QRCode_encode_functions
             If Series_Num > 4 Then
                 Result += Series_Num - 2
             End If
-            Series_Num = 1
+            ' The next line's first tile starts a new run, whatever its colour.
+            Series_Num = 0
         Next
 
         ' Search for same colour tiles in a column
@@ -242,7 +241,7 @@ Partial Module QRCode_encode_functions
             If Series_Num > 4 Then
                 Result += Series_Num - 2
             End If
-            Series_Num = 1
+            Series_Num = 0
         Next
 
         ' Return the penalty for PenaltyOne
@@ -275,12 +274,12 @@ Partial Module QRCode_encode_functions
         Dim Result As Integer
         Result = 0
 
-        ' Both loops stop at Size - 10 so that the 11-tile patterns reach at most Row + 10 or
-        ' Column + 10.
-        For Row As Integer = 1 To Size - 10
-            For Column As Integer = 1 To Size - 10
+        ' Each line is searched to its end: a vertical pattern starts at Row Size - 10 at the
+        ' latest and a horizontal one at Column Size - 10, so that its 11 tiles stay in the grid.
+        For Row As Integer = 1 To Size
+            For Column As Integer = 1 To Size
                 '  Vertical 
-                If (QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 1) And _
+                If Row <= Size - 10 AndAlso ((QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row + 1, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row + 2, Column, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row + 3, Column, QRCode) = 1) And _
@@ -290,13 +289,13 @@ Partial Module QRCode_encode_functions
                    (QRCode_Check_Tile(Tilesize, Row + 7, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row + 8, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row + 9, Column, QRCode) = 0) And _
-                   (QRCode_Check_Tile(Tilesize, Row + 10, Column, QRCode) = 0) Then
+                   (QRCode_Check_Tile(Tilesize, Row + 10, Column, QRCode) = 0)) Then
                     ' The pattern is dark, light, dark, dark, dark, light, dark, then four light
                     ' tiles. Each match adds 40.
                     Result += 40
                 End If
                 ' This is the horizontal form of the same 11-tile pattern.
-                If (QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 1) And _
+                If Column <= Size - 10 AndAlso ((QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 1, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 2, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 3, QRCode) = 1) And _
@@ -306,11 +305,11 @@ Partial Module QRCode_encode_functions
                    (QRCode_Check_Tile(Tilesize, Row, Column + 7, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 8, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 9, QRCode) = 0) And _
-                   (QRCode_Check_Tile(Tilesize, Row, Column + 10, QRCode) = 0) Then
+                   (QRCode_Check_Tile(Tilesize, Row, Column + 10, QRCode) = 0)) Then
                     Result += 40
                 End If
                 ' Vertical 4 tiles with ligth tile and three tile with dark tile
-                If (QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 0) And _
+                If Row <= Size - 10 AndAlso ((QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row + 1, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row + 2, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row + 3, Column, QRCode) = 0) And _
@@ -320,11 +319,11 @@ Partial Module QRCode_encode_functions
                    (QRCode_Check_Tile(Tilesize, Row + 7, Column, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row + 8, Column, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row + 9, Column, QRCode) = 0) And _
-                   (QRCode_Check_Tile(Tilesize, Row + 10, Column, QRCode) = 1) Then
+                   (QRCode_Check_Tile(Tilesize, Row + 10, Column, QRCode) = 1)) Then
                     Result += 40
                 End If
                 ' Horizontal 4 tiles with ligth tile and three tile with dark tile
-                If (QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 0) And _
+                If Column <= Size - 10 AndAlso ((QRCode_Check_Tile(Tilesize, Row, Column, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 1, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 2, QRCode) = 0) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 3, QRCode) = 0) And _
@@ -334,7 +333,7 @@ Partial Module QRCode_encode_functions
                    (QRCode_Check_Tile(Tilesize, Row, Column + 7, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 8, QRCode) = 1) And _
                    (QRCode_Check_Tile(Tilesize, Row, Column + 9, QRCode) = 0) And _
-                   (QRCode_Check_Tile(Tilesize, Row, Column + 10, QRCode) = 1) Then
+                   (QRCode_Check_Tile(Tilesize, Row, Column + 10, QRCode) = 1)) Then
                     ' The reversed pattern, with four light tiles first, also adds 40 for each
                     ' match.
                     Result += 40
