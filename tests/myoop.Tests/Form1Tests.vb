@@ -47,10 +47,7 @@ Public Class Form1Tests
 
     <Fact>
     Sub DataFileOfAnotherTypeMakesNoObjectAndGivesNewIds()
-        Directory.CreateDirectory(Path.GetDirectoryName(SettingsFile))
-        Using stream As New FileStream(SettingsFile, FileMode.Create)
-            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, New OtherData)
-        End Using
+        StoreSettings(New OtherData)
         Using form = Started(freshSettings:=False)
             Assert.False(OtherData.Made)
             Assert.StartsWith(form.appdata.deviceguid & "/" & form.appdata.secureguid & "/", Decode(form.PictureBox1.Image, 5, 5))

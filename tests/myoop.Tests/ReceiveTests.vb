@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Runtime.Serialization.Formatters.Binary
 
 ' The receive loop of Form1 against the transfer server stand-in.
 Public Class ReceiveTests
@@ -37,11 +36,7 @@ Public Class ReceiveTests
     <Fact>
     Sub UploadedFileArrivesByteForByteUnderAUtf8CodePage()
         ' myoop as its own program, where Encoding.Default is UTF-8, as on a Windows set to UTF-8.
-        Dim settings As String = Path.Combine(Folder, SettingsFile)
-        Directory.CreateDirectory(Path.GetDirectoryName(settings))
-        Using stream As New FileStream(settings, FileMode.Create)
-            Call New BinaryFormatter().Serialize(stream, New myoop.CAppData With {.deviceguid = "device-1", .secureguid = "secret-1-secret-1", .Pfad = Folder})
-        End Using
+        StoreSettings(New myoop.CAppData With {.deviceguid = "device-1", .secureguid = "secret-1-secret-1", .Pfad = Folder}, Folder)
         Dim start As New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "myoop.exe")) With {.UseShellExecute = False, .WorkingDirectory = Folder}
         start.EnvironmentVariables("LC_ALL") = "C.UTF-8"
         start.EnvironmentVariables("MYOOP_SERVER") = Url
@@ -59,11 +54,7 @@ Public Class ReceiveTests
 
     <Fact>
     Sub PartThatDoesNotDecryptIsRetriedAndStaysQueued()
-        Directory.CreateDirectory(Path.GetDirectoryName(SettingsFile))
-        Using stream As New FileStream(SettingsFile, FileMode.Create)
-            Dim stored As New myoop.CAppData With {.deviceguid = "device-1", .secureguid = "secret-1-secret-1", .Pfad = Folder}
-            Call New BinaryFormatter().Serialize(stream, stored)
-        End Using
+        StoreSettings(New myoop.CAppData With {.deviceguid = "device-1", .secureguid = "secret-1-secret-1", .Pfad = Folder})
         Using form = Started(freshSettings:=False)
             Upload(Url, {1, 2, 3}, "photo.jpg", "device-1", "another-secret-2", 1)
             Assert.True(WaitFor(Function() form.LStatus.BackColor = Color.Red))

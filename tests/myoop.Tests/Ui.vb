@@ -16,6 +16,15 @@ Module Ui
         Return form
     End Function
 
+    ' Writes data as Form1's data file, below folder when one is given.
+    Sub StoreSettings(data As Object, Optional folder As String = "")
+        Dim file As String = Path.Combine(folder, SettingsFile)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Using stream As New FileStream(file, FileMode.Create)
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, data)
+        End Using
+    End Sub
+
     ' Starts the transfer server stand-in on a free port of 127.0.0.1; returns its URL.
     Function StartServer(ByRef server As Stubs.TransferServer) As String
         Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
