@@ -45,7 +45,6 @@ Public Class Form1
             Next i
         Next section
         rng.Dispose()
-        GUID = GUID.ToString
     End Function
 
     Private Sub TimerGetDBServer_Tick(sender As Object, e As EventArgs)
@@ -77,9 +76,8 @@ Public Class Form1
         appdata.secureguid = appdata.secureguid.ToLower
         Call ChangeSprache(appdata.SprachID)
         TB_Path.Text = appdata.Pfad
-        Dim qrcdata As New QRCode_encode(appdata.deviceguid & "/" & appdata.secureguid & "/" & GenerateCheckSum.ToString, QRCode_encode.QRCodeErrorCorrectionLevel.H, 5, 5, QRCode_encode.QRCodeForce.ForceOwnSettings, QRCode_encode.QRCodeVersion.Version10, QRCode_encode.QRCodeMask.Mask0)
-        Dim tmpimg As Bitmap = qrcdata.Generate()
-        PictureBox1.Image = tmpimg
+        Dim qrcdata As New QRCode_encode(appdata.deviceguid & "/" & appdata.secureguid & "/" & GenerateCheckSum, QRCode_encode.QRCodeErrorCorrectionLevel.H, 5, 5, QRCode_encode.QRCodeForce.ForceOwnSettings, QRCode_encode.QRCodeVersion.Version10, QRCode_encode.QRCodeMask.Mask0)
+        PictureBox1.Image = qrcdata.Generate()
         DownloadProcessStatus = 1
         Timer1.Interval = 5000
         Timer1.Enabled = True
@@ -126,7 +124,7 @@ Public Class Form1
                 Dim request As HttpWebRequest = WebRequest.Create(orgaserver(index) & "checkme.php")
                 request.Timeout = 120000
                 request.Method = "POST"
-                Dim datastream As Stream = CType(request.GetResponse(), HttpWebResponse).GetResponseStream()
+                Dim datastream As Stream = request.GetResponse().GetResponseStream()
                 Dim reader As New StreamReader(datastream)
                 Dim responseFromServer As String = reader.ReadToEnd
                 reader.Close()
@@ -297,18 +295,18 @@ Public Class Form1
 
     Private Sub deletefile()
         Try
-            Dim request2 As HttpWebRequest = WebRequest.Create(url & "deleteme2.php?deviceguid=" & appdata.deviceguid & "&deleteguid=" & deleteguid)
-            request2.Method = "GET"
-            request2.Timeout = 120000
-            Dim response2 As HttpWebResponse = CType(request2.GetResponse(), HttpWebResponse)
-            Dim datastream2 As Stream = response2.GetResponseStream()
-            Dim reader2 As New StreamReader(datastream2)
-            Dim responseFromServer2 As String = reader2.ReadToEnd
-            reader2.Close()
-            datastream2.Close()
-            response2.Dispose()
-            reader2.Dispose()
-            If responseFromServer2 = "nok" Then
+            Dim request As HttpWebRequest = WebRequest.Create(url & "deleteme2.php?deviceguid=" & appdata.deviceguid & "&deleteguid=" & deleteguid)
+            request.Method = "GET"
+            request.Timeout = 120000
+            Dim response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
+            Dim datastream As Stream = response.GetResponseStream()
+            Dim reader As New StreamReader(datastream)
+            Dim responseFromServer As String = reader.ReadToEnd
+            reader.Close()
+            datastream.Close()
+            response.Dispose()
+            reader.Dispose()
+            If responseFromServer = "nok" Then
                 LStatus.Text = GetSprachtext("Schritt 3 muss in 10 Sekunden wiederholt werden")
                 LStatus.BackColor = Color.Red
                 Timer1.Enabled = True
@@ -430,8 +428,7 @@ Public Class Form1
         appdata.secureguid = GUID()
         appdata.lasttime = 0
         Dim qrcdata As New QRCode_encode(appdata.deviceguid & "/" & appdata.secureguid & "/" & GenerateCheckSum, QRCode_encode.QRCodeErrorCorrectionLevel.H, 5, 5, QRCode_encode.QRCodeForce.ForceOwnSettings, QRCode_encode.QRCodeVersion.Version10, QRCode_encode.QRCodeMask.Mask5)
-        Dim tmpimg As Bitmap = qrcdata.Generate()
-        PictureBox1.Image = tmpimg
+        PictureBox1.Image = qrcdata.Generate()
         Dim formatter As New BinaryFormatter
         My.Computer.FileSystem.CreateDirectory("C:\Documents and Settings\All Users\Documents\mYoop")
         Dim stream As New FileStream("C:\Documents and Settings\All Users\Documents\mYoop\data", FileMode.OpenOrCreate)

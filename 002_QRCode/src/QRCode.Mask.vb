@@ -5,8 +5,7 @@ Partial Module QRCode_encode_functions
         ' UTF-8 gives one byte per ASCII character and two to four for others, so "é" becomes 2
         ' bytes and the array can be longer than Text.Length. An empty string gives an empty
         ' array.
-        Dim Encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-        Return Encoding.GetBytes(Text)
+        Return System.Text.Encoding.UTF8.GetBytes(Text)
     End Function
 
     ' Mask the QRCode following mask rules and avoid the worst case for reading
